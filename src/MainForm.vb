@@ -38,6 +38,8 @@ Public Class MainForm
                 End Using
             End If
             rows.DataSource = CreateRows(loader, importFile)
+            ' Bound here, not in New: under Mono a grid bound to the still empty BindingSource makes
+            ' no columns when the rows arrive.
             明細Grid.DataSource = rows
         End Using
     End Sub
