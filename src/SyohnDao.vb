@@ -80,9 +80,10 @@ Public Class SyohnDao
                         End If
                     End Using
                 Catch myException As System.Data.Common.DbException
-                    ' Database errors are logged with the SQL and not rethrown, so callers get
-                    ' Nothing just as for no match.
+                    ' Database errors are logged with the SQL, then rethrown so that the caller
+                    ' doesn't take them for no match.
                     Call gobjCommDB.psbログ出力(myException.Message + " " + SQL)
+                    Throw
                 End Try
             End With
         End Using

@@ -30,4 +30,14 @@ Public Class SyohnDaoTests
         Insert(31, "AB-1", "RED", "M", 20261201)
         Assert.Null(New SyohnDao().Find(1234, 10, "AB-1", "RED", "M", 1200D, 1000D))
     End Sub
+
+    <Fact>
+    Public Sub Find_RaisesTheErrorOfAFailedQuery()
+        Execute("rename table syohn to syohn_away")
+        Try
+            Assert.ThrowsAny(Of System.Data.Common.DbException)(Function() New SyohnDao().Find(1234, 10, "AB-1", "RED", "M", 1200D, 1000D))
+        Finally
+            Execute("rename table syohn_away to syohn")
+        End Try
+    End Sub
 End Class
