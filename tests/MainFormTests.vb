@@ -5,7 +5,7 @@ Public Class MainFormTests
 
     <Fact>
     Public Sub CreateRows_BuildsARowForEachItemWithItsProductCode()
-        Execute("insert into syohn (cd, kaisya, maker, bumon, hinban, color, ssize, dkin, ukin, deldate) values (4900000000011, 1, 1234, 10, 'AB-1', 'RED', 'M', 1200, 1000, 0)")
+        SyohnDaoTests.Insert(4900000000011, "AB-1", "RED", "M")
         Dim rows = MainForm.CreateRows(CsvLoaderTests.Load(CsvLoaderTests.Sheet), "a.csv")
 
         Assert.Equal(2, rows.Count)

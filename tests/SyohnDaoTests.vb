@@ -3,7 +3,7 @@ Imports Xunit
 Public Class SyohnDaoTests
     Inherits DbTest
 
-    Private Shared Sub Insert(cd As Long, hinban As String, color As String, ssize As String, Optional deldate As Integer = 0)
+    Friend Shared Sub Insert(cd As Long, hinban As String, color As String, ssize As String, Optional deldate As Integer = 0)
         Execute("insert into syohn (cd, kaisya, maker, bumon, hinban, color, ssize, dkin, ukin, deldate) values (?, 1, 1234, 10, ?, ?, ?, 1200, 1000, ?)",
                 cd, hinban, color, ssize, deldate)
     End Sub
