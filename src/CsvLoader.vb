@@ -183,9 +183,9 @@ Public Class CsvLoader
                         End If
                     End If
                     If isDateTotal = False AndAlso lineNo = 5 AndAlso val.Index >= columns.IndexOf("P") Then
-                        Dim kosu = 0
-                        If Not String.IsNullOrEmpty(val.Value) AndAlso Integer.TryParse(val.Value, kosu) Then
-                            _tenpoCd.Add(kosu, columns(val.Index))
+                        Dim tenpoCd = 0
+                        If Not String.IsNullOrEmpty(val.Value) AndAlso Integer.TryParse(val.Value, tenpoCd) Then
+                            _tenpoCd.Add(tenpoCd, columns(val.Index))
                         Else
                             isDateTotal = True
                             _totalIndex = val.Index
@@ -212,11 +212,11 @@ Public Class CsvLoader
 
     Private ReadOnly Property Detail(column As String, detailNo As Integer) As String
         Get
-            Dim val = $"{column}{DetailNoToLine(detailNo)}"
-            If Not _csvData.ContainsKey(val) Then
+            Dim key = $"{column}{DetailNoToLine(detailNo)}"
+            If Not _csvData.ContainsKey(key) Then
                 Return String.Empty
             End If
-            Return _csvData(val)
+            Return _csvData(key)
         End Get
     End Property
 
