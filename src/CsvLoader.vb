@@ -23,12 +23,12 @@ Public Class CsvLoader
     End Property
     Public ReadOnly Property DetailNumbers As IEnumerable(Of Integer)
         Get
-            Return _detailNo.Keys.AsEnumerable
+            Return _detailNo.Keys
         End Get
     End Property
     Public ReadOnly Property TenpoCodes As IEnumerable(Of Integer)
         Get
-            Return _tenpoCd.Keys.AsEnumerable
+            Return _tenpoCd.Keys
         End Get
     End Property
 

@@ -16,7 +16,6 @@ Public Class SyohnDao
 
         Dim cmdTarget As System.Data.Common.DbCommand
         Dim SQL As String
-        Dim result As Long?
         Dim rRead As System.Data.Common.DbDataReader
         Dim prm As System.Data.Common.DbParameter
 
@@ -75,8 +74,7 @@ Public Class SyohnDao
                         ' Only the first row is read; with several matches and no ORDER BY,
                         ' which CD is returned is not fixed.
                         If rRead.Read Then
-                            result = CLng(rRead("CD"))
-                            Return result
+                            Return CLng(rRead("CD"))
                         End If
                     End Using
                 Catch myException As System.Data.Common.DbException
